@@ -4,6 +4,49 @@ namespace EChartControlLib {
     
     
     /// <summary>
+    /// The control's outgoing event dispinterface. It declares no members.
+    /// </summary>
+    [ComImportAttribute()]
+    [GuidAttribute("0334887D-9289-4355-841D-01A6E6826255")]
+    [InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIDispatch)]
+    [TypeLibTypeAttribute(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDispatchable)]
+    public interface _DEChartControlEvents {
+    }
+    
+    /// <summary>
+    /// Events interface that ties _DEChartControlEvents to its provider.
+    /// </summary>
+    [ComEventInterfaceAttribute(typeof(_DEChartControlEvents), typeof(_DEChartControlEvents_EventProvider))]
+    [TypeLibTypeAttribute(TypeLibTypeFlags.FHidden)]
+    public interface _DEChartControlEvents_Event {
+    }
+    
+    /// <summary>
+    /// Coclass interface: _DEChartControl plus its events, created as EChartControlClass.
+    /// </summary>
+    [ComImportAttribute()]
+    [GuidAttribute("0523AC23-55B4-46C2-9DB1-489DECF85CF3")]
+    [CoClassAttribute(typeof(EChartControlClass))]
+    public interface EChartControl : _DEChartControl, _DEChartControlEvents_Event {
+    }
+    
+    internal sealed partial class _DEChartControlEvents_EventProvider {
+        
+        // Unadvise every sink helper and release the connection point; nothing to undo before Init.
+        void Finalize() {
+            if ((m_ConnectionPoint == null)) {
+                return;
+            }
+            foreach (_DEChartControlEvents_SinkHelper sinkHelper in m_aEventSinkHelpers) {
+                m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+            }
+            m_aEventSinkHelpers.Clear();
+            Marshal.ReleaseComObject(m_ConnectionPoint);
+            m_ConnectionPoint = null;
+        }
+    }
+    
+    /// <summary>
     /// Event sink class with no class interface. It is hidden from type-library browsers and only
     /// carries the connection cookie for an event subscription.
     /// </summary>

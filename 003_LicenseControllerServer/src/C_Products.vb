@@ -99,7 +99,13 @@ Public Class C_Products
     End Function
 
     Public Function CheckProductTimeBoundKey() As Integer
+        Dim flagMessage As String = ""
+        Dim kg As New prjBridgeKey.clsKeyGenerator
 
+        If (kg.CheckKeyEx_Bridge("IRIS", TimeBoundKey, kg.LicenseNumber_HDD, flagMessage, True)) = False Then
+            Return 0
+        End If
+        Return 1
     End Function
 
 

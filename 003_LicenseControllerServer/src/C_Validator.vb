@@ -91,7 +91,8 @@ Public Class C_Validator
 
             If ConnectionType = CommunicationType.SOCKET Then
                 ' Hosting happens only with a non-empty address and a nonzero port. Otherwise
-                ' ReturnValue stays 0, init returns 0, and no timers start.
+                ' ReturnValue is 0, init returns 0, and no timers start.
+                ReturnValue = 0
                 If (IPAddress <> "") And (PortNo <> Nothing) Then
                     ReturnValue = HostTCPServerByIP(IPAddress, PortNo, False)
                 End If
@@ -122,6 +123,7 @@ Public Class C_Validator
     End Function
 
     Sub TimerTick()
+        If New C_ValidateDongle().validateDongle() <> C_ValidateDongle.ErrorCode.S_OK Then RaiseEvent HardwareRemoved()
     End Sub
 
     Sub ProcessCycle()

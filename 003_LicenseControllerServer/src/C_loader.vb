@@ -44,7 +44,7 @@ Public Class C_loader
                 End With
 
                 '"To get the SUB-Product FROM the LDF File"
-                For Each objXMLSubProduct In objXMLMaster.GetElementsByTagName("APP")
+                For Each objXMLSubProduct In objXMLProduct.GetElementsByTagName("APP")
                     objSubproduct = objProduct.AddSubProduct()
 
                     With objSubproduct

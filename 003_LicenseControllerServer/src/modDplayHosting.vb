@@ -259,11 +259,8 @@ Module modDplayHosting
             Return False
         End If
 
-        Dim flagMessage As String = ""
-        Dim kg As New prjBridgeKey.clsKeyGenerator
-
         With objCurrentProduct
-            If (kg.CheckKeyEx_Bridge("IRIS", .TimeBoundKey, kg.LicenseNumber_HDD, flagMessage, True)) = False Then
+            If .CheckProductTimeBoundKey = 0 Then
                 RemoveUniqueID(objCurrentProduct)
                 Return False
             End If
