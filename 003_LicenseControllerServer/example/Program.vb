@@ -22,11 +22,11 @@ Module Program
     End Function
 
     Private Sub OnApplicationConnected(ByVal ProductID As Integer, ByVal SubProductID As Integer, ByVal UniqueID As String, ByVal PlayerID As Long, ByVal NoOfInstance As Integer) Handles validator.ApplicationConnected
-        Console.WriteLine("ApplicationConnected: product " & ProductID & ", application " & SubProductID & ", unique ID " & UniqueID.TrimEnd(ControlChars.NullChar) & ", client " & PlayerID & ", instances " & NoOfInstance)
+        Console.WriteLine("ApplicationConnected: product " & ProductID & ", application " & SubProductID & ", unique ID " & UniqueID & ", client " & PlayerID & ", instances " & NoOfInstance)
     End Sub
 
     Private Sub OnApplicationDisConnected(ByVal ProductID As Integer, ByVal SubProductID As Integer, ByVal UniqueID As String) Handles validator.ApplicationDisConnected
-        Console.WriteLine("ApplicationDisConnected: product " & ProductID & ", application " & SubProductID & ", unique ID " & UniqueID.TrimEnd(ControlChars.NullChar))
+        Console.WriteLine("ApplicationDisConnected: product " & ProductID & ", application " & SubProductID & ", unique ID " & UniqueID)
     End Sub
 
     Private Sub OnHardwareRemoved() Handles validator.HardwareRemoved

@@ -26,7 +26,7 @@ Public Class C_HexConverter
         result_Data = ""
 
         Do While (Data.Length > 0)
-            AFormat = Hex(Asc(Data.Substring(0, 1).ToString))
+            AFormat = Hex(Asc(Data.Substring(0, 1).ToString)).PadLeft(2, "0"c)
             result_Data = result_Data & AFormat
             Data = Data.Substring(1, Data.Length - 1)
         Loop

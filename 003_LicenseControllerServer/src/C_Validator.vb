@@ -71,7 +71,8 @@ Public Class C_Validator
     ''' </summary>
     Function init(ByVal XMLPath As String, ByVal ConnectionType As CommunicationType) As Integer
         Try
-            ' Passing False overwrites the log on every init.
+            ' Passing False overwrites the log on every init, once an earlier init's log is closed.
+            If Not IsNothing(objWriter) Then objWriter.Close()
             objWriter = New System.IO.StreamWriter(APP_PATH & "HostLicense.txt", False)
             Dim ReturnValue As Integer = 0
             ' Publishes this instance through the module so other code can reach it.
@@ -82,6 +83,7 @@ Public Class C_Validator
             reader = System.IO.File.OpenText(XMLPath)
             ' The file content is passed through Deserialize before it is parsed as XML.
             Dim objXML As String = objSerialize.Deserialize(reader.ReadToEnd)
+            reader.Close()
 
             ReturnValue = LoadXML(objXML)
             If ReturnValue <> Error_Code.S_OK Then
@@ -146,11 +148,14 @@ Public Class C_Validator
     End Function
 
     ''' <summary>
-    ''' Shutdown errors are discarded, so closing never throws.
+    ''' Shuts the server down and stops the timers that init started. Shutdown errors are
+    ''' discarded, so closing never throws.
     ''' </summary>
     Sub CloseLicenseController()
         Try
             ShutDownTCPServer()
+            oTimer.Stop()
+            oTimer1.Stop()
         Catch ex As Exception
             Err.Clear()
         End Try
@@ -197,8 +202,8 @@ Public Class C_Validator
                             .SubProductID = z.GetAttribute("ID")
                             .SubProductName = z.GetAttribute("NAME")
                             .VersionNo = z.GetAttribute("VERSIONNO")
-                            ' Option Strict Off converts the attribute strings implicitly. A
-                            ' non-numeric value throws and yields READING_XML_ERROR.
+                            ' Option Strict Off converts the ID strings implicitly. A non-numeric
+                            ' ID throws and yields READING_XML_ERROR; VERSIONNO and INSTANCES stay text.
                             .NoOfInstance = z.GetAttribute("INSTANCES")
                         End With
                     Next

@@ -85,7 +85,7 @@ Module modDplayHosting
                 uR = BulidStr(byteArrayFromClient, uR.GetType)
 
                 objRequestData = Nothing
-                WriteLog(" Count : " & iRequestCount & "   Processing Request from: " & data & " Product ID : " & uR.ProductID & " Sub Product ID : " & uR.APP_ID & " Version No : " & uR.VersionNo)
+                WriteLog(" Count : " & iRequestCount & "   Processing Request from: " & data & " Product ID : " & uR.ProductID & " Sub Product ID : " & uR.APP_ID & " Version No : " & GetStringFromCharArray(uR.VersionNo))
                 retVal = IsTCPClientExists(data)
                 If retVal = True Then
 
@@ -118,6 +118,7 @@ Module modDplayHosting
     End Sub
 
     Private Function DisconnectClientByID(ByVal ID As UInt32) As Integer
+        iDisConnectCount += 1
         WriteLog("Disconnect Received from :" & ID & " Player : " & iDisConnectCount)
         Dim objPlayer As C_Player = Nothing
         Dim playerID As UInt32
@@ -126,20 +127,18 @@ Module modDplayHosting
         Dim flag As Boolean = False
         playerID = CType(ID, UInt32)
 
-        For i As Integer = 1 To clMainPlayer.Count
+        For i As Integer = clMainPlayer.Count To 1 Step -1
             objPlayer = CType(clMainPlayer.Item(i), C_Player)
 
             With objPlayer
                 If .ID = playerID Then
                     flag = True
-                    uniqueString = .objProduct.UniqueIndetifier
+                    uniqueString = GetStringFromCharArray(.objProduct.UniqueIndetifier)
                     .objSubProduct.Release()
                     .objSubProduct.ReleasePlayer(playerID)
                     RemoveUniqueID(.objProduct)
                     clMainPlayer.Remove(i)
                     objValidator.AppDis(.objProduct.ProductID, .objSubProduct.SubProductID, uniqueString)
-
-                    Exit For
                 End If
             End With
             objPlayer = Nothing
@@ -314,8 +313,8 @@ Module modDplayHosting
         objPlayer.objProduct = objCurrentProduct
         objPlayer.objSubProduct = objCurrentSubProduct
         clMainPlayer.Add(objPlayer)
-        RaiseEvent ApplicationConnected(objCurrentProduct.ProductID, objCurrentSubProduct.SubProductID, New String(objRequestData.UniqueIdentifier), ReceivedPlayerID, objCurrentSubProduct.GetRunningInstances)
-        objValidator.AppCon(objCurrentProduct.ProductID, objCurrentSubProduct.SubProductID, New String(objRequestData.UniqueIdentifier), ReceivedPlayerID, objCurrentSubProduct.GetRunningInstances)
+        RaiseEvent ApplicationConnected(objCurrentProduct.ProductID, objCurrentSubProduct.SubProductID, GetStringFromCharArray(objRequestData.UniqueIdentifier), ReceivedPlayerID, objCurrentSubProduct.GetRunningInstances)
+        objValidator.AppCon(objCurrentProduct.ProductID, objCurrentSubProduct.SubProductID, GetStringFromCharArray(objRequestData.UniqueIdentifier), ReceivedPlayerID, objCurrentSubProduct.GetRunningInstances)
         Return True
     End Function
     Public Sub WriteLog(ByVal Log As String)

@@ -42,5 +42,6 @@ Public Class HardwareKeyTests
         Dim converter As New C_HexConverter
         Assert.Equal("415A", converter.Data_Asc_Hex("AZ"))
         Assert.Equal("AZ", converter.Data_Hex_Asc("415A"))
+        Assert.Equal(vbTab & "A", converter.Data_Hex_Asc(converter.Data_Asc_Hex(vbTab & "A")))
     End Sub
 End Class

@@ -4,7 +4,9 @@ Public Class ValidatorTests
     <Fact>
     Public Sub StandaloneInitLoadsTheLicenceAndAuthorizeMeStaysBehindTheKey()
         Dim validator As New C_Validator
-        Assert.Equal(1, validator.init(WriteLdf(LICENCE_XML), C_Validator.CommunicationType.STANDALONE))
+        Dim ldf As String = WriteLdf(LICENCE_XML)
+        Assert.Equal(1, validator.init(ldf, C_Validator.CommunicationType.STANDALONE))
+        File.Open(ldf, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         Assert.Equal("CUST1", objLicenseInfo.GetCustomValue)
         Assert.NotNull(objLicenseInfo.GetProductByID(10).GetSubProductByID(2))
         Assert.Null(objLicenseInfo.GetProductByID(10).GetSubProductByID(3))
