@@ -24,7 +24,7 @@ namespace AxEChartControlLib
         /// This is set only by CreateSink and used only by DetachSink to undo the connection.
         /// </summary>
         private System.Windows.Forms.AxHost.ConnectionPointCookie cookie;
-		
+        
         public AxEChartControl() : 
             base("0633dbff-8e6c-4b2f-b4e2-08561727d1a8")
         {
@@ -57,8 +57,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetResourcePath", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetResourcePath(strResourcePath);
-            return returnVal;
+            return this.ocx.SetResourcePath(strResourcePath);
         }
         
         /// <summary>
@@ -71,8 +70,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("LoadPaperChart", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.LoadPaperChart(strChart);
-            return returnVal;
+            return this.ocx.LoadPaperChart(strChart);
         }
 
         public virtual bool UnloadPaperChart()
@@ -81,8 +79,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("UnloadPaperChart", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.UnloadPaperChart();
-            return returnVal;
+            return this.ocx.UnloadPaperChart();
         }
 
         public virtual bool SavePaperChart()
@@ -91,8 +88,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SavePaperChart", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SavePaperChart();
-            return returnVal;
+            return this.ocx.SavePaperChart();
         }
         
         public virtual bool SetChartDisplayMode(int iMode)
@@ -101,8 +97,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetChartDisplayMode", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetChartDisplayMode(iMode);
-            return returnVal;
+            return this.ocx.SetChartDisplayMode(iMode);
         }
         
         public virtual int GetChartDisplayMode()
@@ -111,8 +106,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetChartDisplayMode", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetChartDisplayMode();
-            return returnVal;
+            return this.ocx.GetChartDisplayMode();
         }
         
         public virtual void RefreshChart()
@@ -130,8 +124,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetNumberCharts", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetNumberCharts();
-            return returnVal;
+            return this.ocx.GetNumberCharts();
         }
 
         /// <summary>
@@ -145,8 +138,7 @@ namespace AxEChartControlLib
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetChartName", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
 
-            string returnVal = this.ocx.GetChartName(index);
-            return returnVal;
+            return this.ocx.GetChartName(index);
         }
         
         public virtual void SetChartOperationMode(int iOprMode)
@@ -164,8 +156,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetChartOperationMode", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetChartOperationMode();
-            return returnVal;
+            return this.ocx.GetChartOperationMode();
         }
         
         public virtual bool EraseChart(int iEraseMode)
@@ -174,8 +165,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("EraseChart", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.EraseChart(iEraseMode);
-            return returnVal;
+            return this.ocx.EraseChart(iEraseMode);
         }
         
         public virtual bool SavePaperChartImage()
@@ -184,8 +174,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SavePaperChartImage", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SavePaperChartImage();
-            return returnVal;
+            return this.ocx.SavePaperChartImage();
         }
         
         public virtual bool SetParallelRulerDisplayStatus(int iDispStatus)
@@ -194,8 +183,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetParallelRulerDisplayStatus", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetParallelRulerDisplayStatus(iDispStatus);
-            return returnVal;
+            return this.ocx.SetParallelRulerDisplayStatus(iDispStatus);
         }
         
         public virtual int GetParallelRulerDisplayStatus()
@@ -204,8 +192,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetParallelRulerDisplayStatus", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetParallelRulerDisplayStatus();
-            return returnVal;
+            return this.ocx.GetParallelRulerDisplayStatus();
         }
         
         public virtual bool SetParallelRulerAngle(float fAngleDeg)
@@ -214,8 +201,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetParallelRulerAngle", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetParallelRulerAngle(fAngleDeg);
-            return returnVal;
+            return this.ocx.SetParallelRulerAngle(fAngleDeg);
         }
         
         public virtual float GetParallelRulerAngle()
@@ -224,11 +210,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetParallelRulerAngle", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-			// The explicit cast fixes the public return type to float whatever the interop
-			// signature declares. GetDividerRotationAngle, GetDividerInternalAngle,
-			// GetZoomPercentage and both scale-factor getters follow the same pattern.
-			float returnVal = ((float)(this.ocx.GetParallelRulerAngle()));
-            return returnVal;
+            return this.ocx.GetParallelRulerAngle();
         }
         
         /// <summary>
@@ -241,8 +223,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetDividerDisplayStatus", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetDividerDisplayStatus(iType, iDispStatus);
-            return returnVal;
+            return this.ocx.SetDividerDisplayStatus(iType, iDispStatus);
         }
         
         public virtual int GetDividerDisplayStatus(int iType)
@@ -251,8 +232,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetDividerDisplayStatus", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetDividerDisplayStatus(iType);
-            return returnVal;
+            return this.ocx.GetDividerDisplayStatus(iType);
         }
         
         /// <summary>
@@ -265,8 +245,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetDividerRotationAngle", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetDividerRotationAngle(iType, fAngleDeg, fDeltaDeg);
-            return returnVal;
+            return this.ocx.SetDividerRotationAngle(iType, fAngleDeg, fDeltaDeg);
         }
 
         public virtual float GetDividerRotationAngle(int iType)
@@ -275,8 +254,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetDividerRotationAngle", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-			float returnVal = ((float)(this.ocx.GetDividerRotationAngle(iType)));
-            return returnVal;
+            return this.ocx.GetDividerRotationAngle(iType);
         }
         
         public virtual bool SetDividerInternalAngle(int iType, float fAngleDeg)
@@ -285,8 +263,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SetDividerInternalAngle", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SetDividerInternalAngle(iType, fAngleDeg);
-            return returnVal;
+            return this.ocx.SetDividerInternalAngle(iType, fAngleDeg);
         }
         
         public virtual float GetDividerInternalAngle(int iType)
@@ -295,8 +272,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetDividerInternalAngle", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-			float returnVal = ((float)(this.ocx.GetDividerInternalAngle(iType)));
-            return returnVal;
+            return this.ocx.GetDividerInternalAngle(iType);
         }
         
         /// <summary>
@@ -309,8 +285,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetNumberSymbolImages", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetNumberSymbolImages(iSymbCat);
-            return returnVal;
+            return this.ocx.GetNumberSymbolImages(iSymbCat);
         }
         
         /// <summary>
@@ -323,8 +298,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetSymbolImageID", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetSymbolImageID(iSymbCat, index);
-            return returnVal;
+            return this.ocx.GetSymbolImageID(iSymbCat, index);
         }
 
         public virtual string GetSymbolImagePath(int iSymbCat, int index)
@@ -334,8 +308,7 @@ namespace AxEChartControlLib
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetSymbolImagePath", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
 
-            string returnVal = this.ocx.GetSymbolImagePath(iSymbCat, index);
-            return returnVal;
+            return this.ocx.GetSymbolImagePath(iSymbCat, index);
         }
 
         public virtual string GetSymbolImageText(int iSymbCat, int index)
@@ -345,8 +318,7 @@ namespace AxEChartControlLib
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetSymbolImageText", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
 
-            string returnVal = this.ocx.GetSymbolImageText(iSymbCat, index);
-            return returnVal;
+            return this.ocx.GetSymbolImageText(iSymbCat, index);
         }
 
         public virtual void SetActiveSymbolID(int id)
@@ -364,8 +336,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetActiveSymbolID", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetActiveSymbolID();
-            return returnVal;
+            return this.ocx.GetActiveSymbolID();
         }
         
         /// <summary>
@@ -387,8 +358,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetZoomPercentage", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-			float returnVal = ((float)(this.ocx.GetZoomPercentage()));
-            return returnVal;
+            return this.ocx.GetZoomPercentage();
         }
         
         public virtual void SetParallelRulerScaleFactor(float fScaleFact)
@@ -406,8 +376,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetParallelRulerScaleFactor", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-			float returnVal = ((float)(this.ocx.GetParallelRulerScaleFactor()));
-            return returnVal;
+            return this.ocx.GetParallelRulerScaleFactor();
         }
 
         public virtual void SetDividerScaleFactor(int iType, float fScaleFact)
@@ -423,10 +392,9 @@ namespace AxEChartControlLib
         {
             if ((this.ocx == null))
             {
-				throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetDividerScaleFactor", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
-			}
-			float returnVal = ((float)(this.ocx.GetDividerScaleFactor(iType)));
-            return returnVal;
+                throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetDividerScaleFactor", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
+            }
+            return this.ocx.GetDividerScaleFactor(iType);
         }
 
         public virtual void AddCircle()
@@ -484,8 +452,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetDividerOpenCloseFixedLeg", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnVal = this.ocx.GetDividerOpenCloseFixedLeg(iType);
-            return returnVal;
+            return this.ocx.GetDividerOpenCloseFixedLeg(iType);
         }
 
         /// <summary>
@@ -609,8 +576,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SavePaperChartImageName", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SavePaperChartImageName(strPath);
-            return returnVal;
+            return this.ocx.SavePaperChartImageName(strPath);
         }
         
         /// <summary>
@@ -623,8 +589,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SavePaperChartARIFormat", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.SavePaperChartARIFormat(strPath);
-            return returnVal;
+            return this.ocx.SavePaperChartARIFormat(strPath);
         }
         
         public virtual bool LoadPaperChartARIFormat(string strPath)
@@ -633,8 +598,7 @@ namespace AxEChartControlLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("LoadPaperChartARIFormat", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            bool returnVal = this.ocx.LoadPaperChartARIFormat(strPath);
-            return returnVal;
+            return this.ocx.LoadPaperChartARIFormat(strPath);
         }
 
         /// <summary>
