@@ -76,7 +76,7 @@ namespace EChartControlLib {
     [GuidAttribute("0633DBFF-8E6C-4B2F-B4E2-08561727D1A8")]
     [ClassInterfaceAttribute(ClassInterfaceType.None)]
     [ComSourceInterfacesAttribute("EChartControlLib._DEChartControlEvents\0\0")]
-    [TypeLibTypeAttribute(((short)(2)))]
+    [TypeLibTypeAttribute(TypeLibTypeFlags.FCanCreate)]
     public class EChartControlClass : _DEChartControl, EChartControl, _DEChartControlEvents_Event {
         
         /// <summary>

@@ -74,25 +74,21 @@ namespace EChartControlLib
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         [DispId(15)]
         int GetParallelRulerDisplayStatus();
-        /// <summary>
-        /// DispIds from here on are written in hexadecimal, mixed with decimal ones such as 20, 30,
-        /// 40 and 50. 0x10 equals 16 and 0x15 equals 21, so the sequence stays contiguous.
-        /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x10)]
+        [DispId(16)]
         bool SetParallelRulerAngle(float fAngleDeg);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x11)]
+        [DispId(17)]
         float GetParallelRulerAngle();
         /// <summary>
         /// iType selects which divider is addressed; every divider getter and setter takes the same
         /// iType, so pass matching values to pair a set with a get.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x12)]
+        [DispId(18)]
         bool SetDividerDisplayStatus(int iType, int iDispStatus);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x13)]
+        [DispId(19)]
         int GetDividerDisplayStatus(int iType);
         /// <summary>
         /// Takes both an absolute angle and a delta in degrees; how the two combine is decided by
@@ -102,90 +98,90 @@ namespace EChartControlLib
         [DispId(20)]
         bool SetDividerRotationAngle(int iType, float fAngleDeg, float fDeltaDeg);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x15)]
+        [DispId(21)]
         float GetDividerRotationAngle(int iType);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x16)]
+        [DispId(22)]
         bool SetDividerInternalAngle(int iType, float fAngleDeg);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x17)]
+        [DispId(23)]
         float GetDividerInternalAngle(int iType);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x18)]
+        [DispId(24)]
         int GetNumberSymbolImages(int iSymbCat);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x19)]
+        [DispId(25)]
         int GetSymbolImageID(int iSymbCat, int index);
         /// <summary>
         /// Valid indexes run from zero to GetNumberSymbolImages(iSymbCat) minus one, using the same
         /// category for both calls.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x1a)]
+        [DispId(26)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetSymbolImagePath(int iSymbCat, int index);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x1b)]
+        [DispId(27)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetSymbolImageText(int iSymbCat, int index);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x1c)]
+        [DispId(28)]
         void SetActiveSymbolID(int id);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x1d)]
+        [DispId(29)]
         int GetActiveSymbolID();
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         [DispId(30)]
         void SetZoomPercentage(float fPerc);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x1f)]
+        [DispId(31)]
         float GetZoomPercentage();
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x20)]
+        [DispId(32)]
         void SetParallelRulerScaleFactor(float fScaleFact);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x21)]
+        [DispId(33)]
         float GetParallelRulerScaleFactor();
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x22)]
+        [DispId(34)]
         void SetDividerScaleFactor(int iType, float fScaleFact);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x23)]
+        [DispId(35)]
         float GetDividerScaleFactor(int iType);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x24)]
+        [DispId(36)]
         void AddCircle();
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x25)]
+        [DispId(37)]
         void SetActiveSymbolString([MarshalAs(UnmanagedType.BStr)] string strVal);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x26)]
+        [DispId(38)]
         void ResetParallelRuler();
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x27)]
+        [DispId(39)]
         void ResetDivider(int iType);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         [DispId(40)]
         void SetDividerOpenCloseFixedLeg(int iType, int iPart);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x29)]
+        [DispId(41)]
         int GetDividerOpenCloseFixedLeg(int iType);
         /// <summary>
         /// Records an answer keyed by chart name and category; SaveResult persists what was
         /// recorded.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x2a)]
+        [DispId(42)]
         void UpdateAnswer([MarshalAs(UnmanagedType.BStr)] string strChart, int iChartCat, [MarshalAs(UnmanagedType.BStr)] string strAns);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x2b)]
+        [DispId(43)]
         void SaveResult();
         /// <summary>
         /// Colour channels are passed separately, each expected in 0 to 255; for example 255, 0, 0
         /// gives red.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x2c)]
+        [DispId(44)]
         void SetLineColor(int iR, int iG, int iB);
         /// <summary>
         /// The callback is passed as a 32-bit int, so a function pointer only fits in a 32-bit
@@ -193,44 +189,44 @@ namespace EChartControlLib
         /// call it, or the pointer dangles once the delegate is collected.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x2d)]
+        [DispId(45)]
         void SetLeftButtonCallback(int ptrCallback);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x2e)]
+        [DispId(46)]
         void SetMidButtonCallback(int ptrCallback);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x2f)]
+        [DispId(47)]
         void SetRightButtonCallback(int ptrCallback);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x30)]
+        [DispId(48)]
         void SetActiveSymbolAngle(float fAngleDeg);
         /// <summary>
         /// iLock is an int flag rather than a bool, so the control defines which values lock and
         /// which unlock zoom.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x31)]
+        [DispId(49)]
         void SetZoomLock(int iLock);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         [DispId(50)]
         void AddCompassMark();
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x33)]
+        [DispId(51)]
         void SetCompassArcOperation(int iMode);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x34)]
+        [DispId(52)]
         void SetActiveSymbolFontInfo(int iSize, int iStyle);
         /// <summary>
         /// Unlike SavePaperChartImage, this variant takes the destination path explicitly.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x35)]
+        [DispId(53)]
         bool SavePaperChartImageName([MarshalAs(UnmanagedType.BStr)] string strPath);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x36)]
+        [DispId(54)]
         bool SavePaperChartARIFormat([MarshalAs(UnmanagedType.BStr)] string strPath);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
-        [DispId(0x37)]
+        [DispId(55)]
         bool LoadPaperChartARIFormat([MarshalAs(UnmanagedType.BStr)] string strPath);
     }
 }

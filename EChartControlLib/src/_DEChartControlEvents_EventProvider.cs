@@ -40,7 +40,7 @@ namespace EChartControlLib {
             // A failing HRESULT, such as the container not offering this event interface, surfaces
             // as an exception and leaves the connection point and sink list unset.
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp, out ConnectionPoint);
-            m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(ConnectionPoint));
+            m_ConnectionPoint = ConnectionPoint;
             // The sink list stays null until Init has run.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
