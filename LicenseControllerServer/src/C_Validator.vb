@@ -12,8 +12,8 @@ Imports System.Runtime.InteropServices
 <ClassInterface(ClassInterfaceType.AutoDual)> _
 Public Class C_Validator
 
-    Private oTimer As System.Timers.Timer
-    Private oTimer1 As System.Timers.Timer
+    Private oHardwareTimer As System.Timers.Timer
+    Private oCycleTimer As System.Timers.Timer
 
     Public Event ApplicationConnected(ByVal ProuductID As Integer, ByVal SubProductID As Integer, ByVal UniqueID As String, ByVal PlayerID As Long, ByVal NoOfInstance As Integer)
     Public Event ApplicationDisConnected(ByVal ProuductID As Integer, ByVal SubProductID As Integer, ByVal UniqueID As String)
@@ -104,18 +104,18 @@ Public Class C_Validator
                 End If
             End If
 
-            oTimer = New System.Timers.Timer
+            oHardwareTimer = New System.Timers.Timer
             ' 180000 ms is 3 minutes.
-            oTimer.Interval = 180000
-            AddHandler oTimer.Elapsed, AddressOf Me.TimerTick
-            oTimer.Start()
+            oHardwareTimer.Interval = 180000
+            AddHandler oHardwareTimer.Elapsed, AddressOf Me.TimerTick
+            oHardwareTimer.Start()
 
-            oTimer1 = New System.Timers.Timer
+            oCycleTimer = New System.Timers.Timer
             ' Every 1000 ms. Elapsed runs on thread-pool threads, so cycles can overlap if one
             ' takes longer than a second.
-            oTimer1.Interval = 1000
-            AddHandler oTimer1.Elapsed, AddressOf Me.ProcessCycle
-            oTimer1.Start()
+            oCycleTimer.Interval = 1000
+            AddHandler oCycleTimer.Elapsed, AddressOf Me.ProcessCycle
+            oCycleTimer.Start()
 
             init = Error_Code.S_OK
         Catch ex As Exception
@@ -154,8 +154,8 @@ Public Class C_Validator
     Sub CloseLicenseController()
         Try
             ShutDownTCPServer()
-            oTimer.Stop()
-            oTimer1.Stop()
+            oHardwareTimer.Stop()
+            oCycleTimer.Stop()
         Catch ex As Exception
             Err.Clear()
         End Try

@@ -64,7 +64,7 @@ Module modDplayHosting
     Delegate Sub SckRecvData(ByVal playerID As UInt32, ByVal iAddress As IntPtr, ByVal size As Integer)
     Delegate Sub ApplicationCon(ByVal ProuductID As Integer, ByVal SubProductID As Integer, ByVal UniqueID As String, ByVal PlayerID As Long, ByVal NoOfInstance As Integer)
     Delegate Sub PlayerConnDetails(ByVal playerID As UInt32)
-    Delegate Sub ClientConnDetails(ByVal clientTD As UInt32)
+    Delegate Sub ClientConnDetails(ByVal clientID As UInt32)
     Delegate Sub ReceiveTCPServerData(ByVal clientID As UInt32, ByVal iAddress As IntPtr, ByVal size As Integer)
     Public PID As Integer
     Public objWriter As System.IO.StreamWriter
@@ -72,25 +72,24 @@ Module modDplayHosting
     Public Sub ProcessRequest()
         Dim len As Integer
         Dim byteArrayFromClient(1024) As Byte
-        Dim packetID As UInt32
         len = 1024
-        Dim uR As New RECEIVE_DATA
-        Dim data As UInt32 = 0
+        Dim objReceivedData As New RECEIVE_DATA
+        Dim clientID As UInt32 = 0
         Dim retVal As Boolean
 
-        retVal = PollTCPServer(data, byteArrayFromClient, len)
+        retVal = PollTCPServer(clientID, byteArrayFromClient, len)
         If retVal = True Then
             SyncLock byteArrayFromClient
                 iRequestCount += 1
-                uR = BulidStr(byteArrayFromClient, uR.GetType)
+                objReceivedData = BulidStr(byteArrayFromClient, objReceivedData.GetType)
 
                 objRequestData = Nothing
-                WriteLog(" Count : " & iRequestCount & "   Processing Request from: " & data & " Product ID : " & uR.ProductID & " Sub Product ID : " & uR.APP_ID & " Version No : " & GetStringFromCharArray(uR.VersionNo))
-                retVal = IsTCPClientExists(data)
+                WriteLog(" Count : " & iRequestCount & "   Processing Request from: " & clientID & " Product ID : " & objReceivedData.ProductID & " Sub Product ID : " & objReceivedData.APP_ID & " Version No : " & GetStringFromCharArray(objReceivedData.VersionNo))
+                retVal = IsTCPClientExists(clientID)
                 If retVal = True Then
 
-                ReceivedPlayerID = data
-                objRequestData = uR
+                    ReceivedPlayerID = clientID
+                    objRequestData = objReceivedData
 
                     SendData(ReceivedPlayerID, ValidateLicense())
 
@@ -102,14 +101,14 @@ Module modDplayHosting
     End Sub
 
     Public Sub ProcessDisconnect()
-        Dim obr() As UInteger
-        Dim r As Integer
-        ReDim obr(0 To 200)
-        If PollTCPServerCurrDisConnClients(obr(0), r) = True Then
-            SyncLock obr
-                For i As Integer = 0 To Math.Min(r, obr.Length) - 1
+        Dim clientIDs() As UInteger
+        Dim clientCount As Integer
+        ReDim clientIDs(0 To 200)
+        If PollTCPServerCurrDisConnClients(clientIDs(0), clientCount) = True Then
+            SyncLock clientIDs
+                For i As Integer = 0 To Math.Min(clientCount, clientIDs.Length) - 1
 
-                    DisconnectClientByID(obr(i))
+                    DisconnectClientByID(clientIDs(i))
                 Next
             End SyncLock
 
@@ -125,7 +124,7 @@ Module modDplayHosting
         Dim uniqueString As String = ""
 
         Dim flag As Boolean = False
-        playerID = CType(ID, UInt32)
+        playerID = ID
 
         For i As Integer = clMainPlayer.Count To 1 Step -1
             objPlayer = CType(clMainPlayer.Item(i), C_Player)
@@ -152,7 +151,7 @@ Module modDplayHosting
 
         Dim i As Integer
         For i = 0 To str.Length - 1
-            arr(i) = CType(str.Chars(i), Char)
+            arr(i) = str.Chars(i)
         Next
         arr(i) = ControlChars.NullChar
 
