@@ -5,7 +5,7 @@ Public Class TcpServerTests
         Dim port As Integer = FreePort()
         validator.IPAddress = "127.0.0.1"
         validator.PortNo = port
-        Assert.Equal(1, validator.init(WriteLdf(LICENCE_XML), C_Validator.CommunicationType.SOCKET))
+        Assert.Equal(C_Validator.Error_Code.S_OK, validator.init(WriteLdf(LICENCE_XML), C_Validator.CommunicationType.SOCKET))
         Return port
     End Function
 

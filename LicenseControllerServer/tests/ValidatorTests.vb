@@ -5,7 +5,7 @@ Public Class ValidatorTests
     Public Sub StandaloneInitLoadsTheLicenceAndAuthorizeMeStaysBehindTheKey()
         Dim validator As New C_Validator
         Dim ldf As String = WriteLdf(LICENCE_XML)
-        Assert.Equal(1, validator.init(ldf, C_Validator.CommunicationType.STANDALONE))
+        Assert.Equal(C_Validator.Error_Code.S_OK, validator.init(ldf, C_Validator.CommunicationType.STANDALONE))
         File.Open(ldf, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         Assert.Equal("CUST1", objLicenseInfo.GetCustomValue)
         Assert.NotNull(objLicenseInfo.GetProductByID(10).GetSubProductByID(2))
@@ -18,7 +18,7 @@ Public Class ValidatorTests
 
     <Fact>
     Public Sub MalformedLdfGivesReadingXmlError()
-        Assert.Equal(3, New C_Validator().init(WriteLdf("<LDF><PRODUCT ID=""10"">"), C_Validator.CommunicationType.STANDALONE))
+        Assert.Equal(C_Validator.Error_Code.READING_XML_ERROR, New C_Validator().init(WriteLdf("<LDF><PRODUCT ID=""10"">"), C_Validator.CommunicationType.STANDALONE))
     End Sub
 
     <Fact>
@@ -40,7 +40,7 @@ Public Class ValidatorTests
     <Fact>
     Public Sub CheckValidityRefusesAListedProductWhoseKeyIsRefused()
         objWriter = New StreamWriter(New MemoryStream())
-        Assert.Equal(1, New C_Validator().LoadXML(LICENCE_XML))
+        Assert.Equal(C_Validator.Error_Code.S_OK, New C_Validator().LoadXML(LICENCE_XML))
         Assert.Equal(0, objLicenseInfo.GetProductByID(10).CheckProductTimeBoundKey())
         Assert.Equal(0, objLicenseInfo.CheckValidity(10, 1, 1))
     End Sub
